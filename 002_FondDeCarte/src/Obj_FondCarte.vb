@@ -808,7 +808,7 @@ FinDetection:
         If XminFondDeCarteAI > 0 Then
             XminAI = XminFondDeCarteAI * -1
         Else
-            XminAI = XminFondDeCarteAI
+            XminAI = XminFondDeCarteAI * -1
         End If
 
         If YminFondDeCarteAI > 0 Then
