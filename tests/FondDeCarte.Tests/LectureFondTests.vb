@@ -33,6 +33,16 @@ Public Class LectureFondTests
         Assert.Equal({176.25, 171.25, 508.75, 171.25}, {Points.XminCalque, Points.YminCalque, Points.XmaxCalque, Points.YmaxCalque})
     End Sub
 
+    <Fact>
+    Sub AfficheLIdentifiantDeLElement()
+        Dim Fond = Lire(EcrireAI(Calque("Communes.S", Carre(0, 0, 10), "/AdobeNoteAttribute (C1) XT", Carre(10, 0, 10), "/AdobeNoteAttribute (C2) XT")))
+        Dim Element As Obj_ElementCartographique = Fond.Calques(1).ElementsCalques(2)
+
+        Dim Textes = RepondreAuxDialogues(Sub() Element.AfficherIden())
+
+        Assert.Equal({"C2"}, Textes)
+    End Sub
+
     ' Each identifier form of the file, with a segment number after the dash.
     <Theory>
     <InlineData("", "%_(C7-2) /UnicodeString (AdobeNoteAttribute) ,")>
