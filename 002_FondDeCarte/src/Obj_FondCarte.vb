@@ -74,15 +74,17 @@ Public Class Obj_FondCarte
         MyFileStream = System.IO.File.OpenRead(FichierFond)
         ColorFileStream = New System.IO.StreamReader(MyFileStream, System.Text.Encoding.Default)
         TexteFichier = ColorFileStream.ReadToEnd()
+        ColorFileStream.Close()
 
         ' CRLF is replaced before lone CR and LF so that one Windows line break becomes one
-        ' separator, not two. After the last step every line ends in CRLF, which LireLigne relies
-        ' on. A pair of Chr(255) already in the text also becomes a line break.
+        ' separator, not two. After the last steps every line, the last one too, ends in CRLF,
+        ' which LireLigne relies on. A pair of Chr(255) already in the text also becomes a line break.
         CaractereSeparateur = Chr(255) & Chr(255)
         TexteFichier = Replace(TexteFichier, ControlChars.CrLf, CaractereSeparateur)
         TexteFichier = Replace(TexteFichier, ControlChars.Cr, CaractereSeparateur)
         TexteFichier = Replace(TexteFichier, ControlChars.Lf, CaractereSeparateur)
         TexteFichier = Replace(TexteFichier, CaractereSeparateur, ControlChars.CrLf)
+        If Right(TexteFichier, 2) <> ControlChars.CrLf Then TexteFichier = TexteFichier & ControlChars.CrLf
 
         SizeFileTotal = Len(TexteFichier)
 

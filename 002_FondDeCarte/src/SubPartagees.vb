@@ -132,7 +132,7 @@ Module SubPartagees
         ' Must use the same reference value as CalculerRayonCercles, or the legend circles will
         ' not match the map.
         If (VmaxCercle = 0) Then
-            maxCercle = Math.Sqrt(Math.Abs(ValCercles_c(5)))
+            maxCercle = Math.Sqrt(Math.Max(Math.Abs(ValCercles(1)), Math.Abs(ValCercles(nLignes_Q_))))
         Else
             maxCercle = Math.Sqrt(Math.Abs(VmaxCercle))
         End If

@@ -96,6 +96,29 @@ Public Class CartesTests
         Assert.Equal({2, 10, 10, 20}, Rayons.Skip(1))
     End Sub
 
+    <Fact>
+    Sub LegendeLesCerclesALEchelleDeLaCarte()
+        ' The negative value has the largest magnitude: on the map it gets the 40 pixels of radius.
+        Dim Quantites() As Double = {0, -10000, 2500}
+        Dim Iden() As String = {"", "A", "B"}, Nom() As String = {"", "a", "b"}
+        Dim Rayons(2) As Integer, Idens(2), Noms(2) As String, Valeurs(2) As Double, PositifNegatif As Boolean = False
+        CalculerRayonCercles(2, Quantites, Iden, Nom, 40, 0, Rayons, Idens, Noms, Valeurs, PositifNegatif)
+        LegendeLastY = 0
+
+        ' The legend fills negative circles blue: its blue disc must be as wide as the map's.
+        Dim Gauche As Integer = Integer.MaxValue, Droite As Integer = Integer.MinValue
+        Using Image As New Bitmap(950, 750), Graphique As Graphics = Graphics.FromImage(Image)
+            LegendeCerclesCombin(Graphique, "quantite", 2, Rayons, Valeurs, Noms, 0, 0, 40, 0, PositifNegatif, "TYPEA")
+            For x = 0 To Image.Width - 1
+                For y = 0 To Image.Height - 1
+                    If Image.GetPixel(x, y).ToArgb() = Color.Blue.ToArgb() Then Gauche = Math.Min(Gauche, x) : Droite = Math.Max(Droite, x)
+                Next
+            Next
+        End Using
+
+        Assert.InRange(Droite - Gauche + 1, 2 * Rayons(1) - 2, 2 * Rayons(1) + 2)
+    End Sub
+
     Private Shared Function Teintes(ByVal R() As Integer, ByVal G() As Integer, ByVal B() As Integer) As Color()
         Return Enumerable.Range(1, UBound(R)).Select(Function(i) Color.FromArgb(R(i), G(i), B(i))).ToArray()
     End Function

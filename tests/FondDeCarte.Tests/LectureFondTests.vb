@@ -43,6 +43,17 @@ Public Class LectureFondTests
         Assert.Equal({"C2"}, Textes)
     End Sub
 
+    <Fact>
+    Sub LitUnFichierSansSautDeLigneFinal()
+        Dim Chemin = EcrireAI(Calque("Communes.S", Carre(0, 0, 10), "/AdobeNoteAttribute (C1) XT"))
+        IO.File.WriteAllText(Chemin, IO.File.ReadAllText(Chemin).TrimEnd())
+
+        Dim Fond = Lire(Chemin)
+
+        Assert.False(Fond.ErreurFatale)
+        Assert.Equal("C1", Fond.Calques(1).ElementsCalques(1).iden)
+    End Sub
+
     ' Each identifier form of the file, with a segment number after the dash.
     <Theory>
     <InlineData("", "%_(C7-2) /UnicodeString (AdobeNoteAttribute) ,")>
