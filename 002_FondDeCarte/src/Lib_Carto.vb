@@ -135,6 +135,8 @@ Public Class Obj_CarteCombin1
         Next
 
         LegendeCerclesCombin(AffichageCarte, NomVarCercle, nLignes_Q_, RayonsCercles, ValCercles, NomCercles, CouleurDisque, CouleurCirconf, PixelsMaximum, VmaxCercle, YaPositifNegatif, "TYPEA")
+        pen.Dispose()
+        brush.Dispose()
 
     End Sub
 
@@ -274,6 +276,8 @@ Public Class Obj_CarteCombin2
         HistogrammeInitialiser(AffichageCarte, nLignes_R_, Data_R_, Nclasses, Born, couleur_R, couleur_G, couleur_B)
 
         LegendeCerclesCombin(AffichageCarte, NomVarCercle, nLignes_Q_, RayonsCercles, ValCercles, NomCercles, CouleurDisqueCercle, CouleurCirconf, PixelsMaximum, VmaxCercle, YaPositifNegatif, "TYPEB")
+        pen.Dispose()
+        brush.Dispose()
 
     End Sub
     '========================================================================================
@@ -419,6 +423,8 @@ Public Class Obj_CarteCombin3
         Next
 
         LegendeCerclesCombin(AffichageCarte, NomVarCercle, nLignes_Q_, RayonsCercles, ValCercles, NomCercles, CouleurDisque, CouleurCirconf, PixelsMaximum, VmaxCercle, YaPositifNegatif, "TYPEA")
+        pen.Dispose()
+        brush.Dispose()
 
     End Sub
 #End Region

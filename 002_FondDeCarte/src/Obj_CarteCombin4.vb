@@ -211,6 +211,8 @@ Public Class Obj_CarteCombin4
                           RayonsCercles, ValCercles, NomCercles, _
                             CouleurFond, CouleurCirconf, PixelsMaximum, VmaxCercle, YaPositifNegatif, _
                             "TYPEB")
+        Crayon.Dispose()
+        pinceau.Dispose()
 
     End Sub
 

@@ -128,6 +128,8 @@ Public Class Obj_CarteFond
                 End If
             Next
         End With
+        Crayon.Dispose()
+        pinceau.Dispose()
 
     End Sub
 #End Region
@@ -171,6 +173,8 @@ Public Class Obj_CarteFond
                 End If
             Next
         End With
+        Crayon.Dispose()
+        pinceau.Dispose()
 
     End Sub
 #End Region
@@ -253,6 +257,10 @@ Public Class Obj_CarteFond
                 End If
             Next
         End With
+        police.Dispose()
+        pinceau.Dispose()
+        pinceau3.Dispose()
+        Crayon.Dispose()
 
     End Sub
 #End Region

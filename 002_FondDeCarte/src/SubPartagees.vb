@@ -72,6 +72,7 @@ Module SubPartagees
         End If
         ' Records the top of the last label for the legends drawn after this one.
         LegendeLastY = PosYLegende
+        Contours.Dispose() : Remplissage.Dispose() : PoliceVar.Dispose() : PoliceModal.Dispose() : BrushLettre.Dispose()
     End Sub
 
     ''' <summary>
@@ -222,6 +223,7 @@ Module SubPartagees
             affichageCarte.DrawString(ValeurLegende, PoliceModal, BrushLettre, PosXLegende, PosYLegende - 4)
             yLegende = yLegende + rayon_c / 2
         Next i
+        Contours.Dispose() : Remplissage.Dispose() : PoliceVar.Dispose() : PoliceModal.Dispose() : BrushLettre.Dispose()
     End Sub
 
     ''' <summary>
@@ -519,6 +521,7 @@ Module SubPartagees
             affichageCarte.DrawString(txtAbsenceInfo, PoliceRapport, BrushLettre, debutLegendeX, debutLegendeY)
         End If
         LegendeLastY = debutLegendeY
+        Contours.Dispose() : Remplissage.Dispose() : PoliceVar.Dispose() : PoliceRapport.Dispose() : PoliceSmall.Dispose() : BrushLettre.Dispose()
     End Sub
 
     ''' <summary>
@@ -915,9 +918,10 @@ Module SubPartagees
 
         Array.Reverse(VecteurCopie, 1, NlignesStat)
 
-        ' Fewer than 6 values give one class per value.
+        ' Fewer than 6 values give one class per value, in equal-count classes.
         If (NlignesStat < 6) Then
-            DiscretisationPetitEffectif = "=EF"
+            DiscretisationPetitEffectif = "=Ef"
+            Discretisation = DiscretisationPetitEffectif
             Nclasses = NlignesStat
         End If
         Select Case (Discretisation)
@@ -1242,6 +1246,7 @@ ValeurSuivante:
         Dim diff As Double = Math.Abs(Born(Nclasses) - Born(0))
         ' Stops before dividing by a zero range or a zero maximum density.
         If (diff = 0 Or VmaxValeursHisto = 0) Then
+            Remplissage.Dispose() : Contours.Dispose() : CrayonRouge.Dispose() : CrayonBleu.Dispose()
             Exit Sub 'ajout mai 2017 car une valeur manquante a fait un histo vide et division par zéro ailleurs
         End If
         For i As Long = 1 To Nclasses
@@ -1300,6 +1305,7 @@ ValeurSuivante:
 
         ' Moves the cursor below the charts.
         LegendeLastY = LegendeLastY + 120
+        Remplissage.Dispose() : Contours.Dispose() : CrayonRouge.Dispose() : CrayonBleu.Dispose()
     End Sub
 
     Public Sub HistogrammeInitialiser(ByRef affichageCarte As Graphics, ByVal nLignes_R_ As Long, ByVal Data_R_() As Double, ByVal Nclasses As Integer, ByVal Born() As Double, ByVal Couleur_R() As Integer, ByVal Couleur_G() As Integer, ByVal Couleur_B() As Integer)
@@ -1361,7 +1367,8 @@ ValeurSuivante:
                 ' = 1, so SD = 1.
                 Statistiques(i, 3) = Statistiques(i, 3) / Statistiques(i, 1)
                 Statistiques(i, 3) = Statistiques(i, 3) - Statistiques(i, 2) * Statistiques(i, 2)
-                Statistiques(i, 3) = Math.Sqrt(Statistiques(i, 3))
+                ' Rounding can leave identical values a tiny negative variance, read as 0.
+                Statistiques(i, 3) = Math.Sqrt(Math.Max(0, Statistiques(i, 3)))
             Else
                 Statistiques(i, 3) = -1.0E+99
             End If
