@@ -48,6 +48,7 @@ Module Module1
         Select Case vsrtNetDotFrameworkLastVersionDirectory
             Case ""
                 MsgBox("Installez .Net Framework4 ou supérieuret recommencez l'installation...", MsgBoxStyle.Critical)
+                End
         End Select
 
         vsrtNetDotFrameworkLastVersionDirectory = vsrtNetDotFrameworkLastVersionDirectory + "\regasm.exe"
@@ -59,14 +60,16 @@ Module Module1
         ElseIf bExist = bInstall Then
             If bIs64BitOperatingSystem Then
                 ' On a 64-bit system the DLL is expected in the 32-bit Program Files folder.
-                sFkRegasmShell = vsrtNetDotFrameworkLastVersionDirectory + " " + """" + "C:\Program Files (x86)\CoucouCarto\FondDeCarte.dll" + """" + "  /tlb:FondDeCarte.tlb  /codebase"
+                sFkRegasmShell = """" + "C:\Program Files (x86)\CoucouCarto\FondDeCarte.dll" + """" + "  /tlb:FondDeCarte.tlb  /codebase"
             Else
-                sFkRegasmShell = vsrtNetDotFrameworkLastVersionDirectory + " " + """" + "C:\Program Files\CoucouCarto\FondDeCarte.dll" + """" + "  /tlb:FondDeCarte.tlb  /codebase"
+                sFkRegasmShell = """" + "C:\Program Files\CoucouCarto\FondDeCarte.dll" + """" + "  /tlb:FondDeCarte.tlb  /codebase"
             End If
             Try
-                ' Shell starts regasm without waiting, so the Catch only covers a failure to
-                ' launch, not a failed registration.
-                Shell(sFkRegasmShell, AppWinStyle.MinimizedFocus)
+                ' regasm is awaited: a failure to launch it or a non-zero exit code (a failed
+                ' registration) both end in the Catch.
+                Dim Regasm As Process = Start(New ProcessStartInfo(vsrtNetDotFrameworkLastVersionDirectory, sFkRegasmShell) With {.WindowStyle = ProcessWindowStyle.Minimized})
+                Regasm.WaitForExit()
+                If Regasm.ExitCode <> 0 Then Throw New Exception("regasm : " & Regasm.ExitCode)
                 MsgBox("Les composants sont maintenant installés", vbInformation)
             Catch
                 MsgBox("Erreur, les composants n'ont pas été installés", vbCritical)

@@ -1,5 +1,6 @@
 ''' <summary>
-''' The installer runs as its own process, since its End would end the test runner.
+''' The installer's End would end the test runner: it runs as its own process, or in the runner only
+''' once a framework folder is laid out that keeps it from every End.
 ''' </summary>
 Public Class InstallationTests
 
@@ -18,6 +19,44 @@ Public Class InstallationTests
 
         Assert.True(Fini)
         Assert.Equal(0, Programme.ExitCode)
+    End Sub
+
+    ' A regasm that ends in error is reported as a failure. Mono's file checks keep the backslashes
+    ' of "WINDOWS\Microsoft.NET\Framework\v4.x\regasm.exe" in the names, while its process start
+    ' reads them as folders: the framework folder is laid out both ways in the current folder.
+    <Fact>
+    Sub SignaleUnEnregistrementEchoue()
+        Dim Dossier As String = Nothing, Framework As String = Nothing, Version As String = Nothing
+        ' The installer takes the first listed entry holding "\v4", which must be the version folder,
+        ' not the regasm file beside it: names and creation orders are tried until it comes first.
+        For Essai = 0 To 19
+            Version = "4." & (Essai \ 2)
+            Dossier = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
+            Framework = IO.Path.Combine(Dossier, "WINDOWS\Microsoft.NET\Framework\")
+            IO.Directory.CreateDirectory(Framework)
+            If Essai Mod 2 = 0 Then IO.Directory.CreateDirectory(IO.Path.Combine(Framework, "\v" & Version))
+            IO.File.WriteAllText(IO.Path.Combine(Framework, "\v" & Version & "\regasm.exe"), "")
+            IO.Directory.CreateDirectory(IO.Path.Combine(Framework, "\v" & Version))
+            If Not IO.Directory.GetFileSystemEntries(Framework)(0).EndsWith("regasm.exe") Then Exit For
+        Next
+        Assert.False(IO.Directory.GetFileSystemEntries(Framework)(0).EndsWith("regasm.exe"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(Dossier, "WINDOWS/Microsoft.NET/Framework/v" & Version))
+        For Each Regasm In {IO.Path.Combine(Framework, "\v" & Version & "\regasm.exe"), IO.Path.Combine(Dossier, "WINDOWS/Microsoft.NET/Framework/v" & Version & "/regasm.exe")}
+            IO.File.WriteAllText(Regasm, "#!/bin/sh" & vbLf & "exit 3" & vbLf)
+            Process.Start("chmod", "+x """ & Regasm & """").WaitForExit()
+        Next
+
+        Dim Main = Reflection.Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "InscriptionClasses.exe")).GetType("InscriptionClasses.Module1").GetMethod("Main")
+        Dim Precedent As String = Environment.CurrentDirectory
+        Dim Textes As List(Of String)
+        Try
+            Environment.CurrentDirectory = Dossier
+            Textes = RepondreAuxDialogues(Sub() Main.Invoke(Nothing, Nothing))
+        Finally
+            Environment.CurrentDirectory = Precedent
+        End Try
+
+        Assert.Equal({"Erreur, les composants n'ont pas été installés"}, Textes)
     End Sub
 
 End Class
