@@ -32,9 +32,9 @@ Public Class Obj_CarteCombin1
 
         ' One element is only a placeholder. The class colours are read at indices 1 to Nclasses,
         ' so InitialiserGammeCouleurs has to leave at least Nclasses + 1 entries.
-        Dim Denom_B(0), Denom_G(0), Denom_R(0) As Integer
+        Dim Couleur_B(0), Couleur_G(0), Couleur_R(0) As Integer
 
-        InitialiserGammeCouleurs(Couleurs, Nclasses, Born, ValeurDivergence, Denom_R, Denom_G, Denom_B, InversionGammeCouleurs)
+        InitialiserGammeCouleurs(Couleurs, Nclasses, Born, ValeurDivergence, Couleur_R, Couleur_G, Couleur_B, InversionGammeCouleurs)
 
         ' One row per class index 0 to Nclasses with four values each. It is computed before
         ' drawing because the legend code receives it.
@@ -46,7 +46,7 @@ Public Class Obj_CarteCombin1
         LegendeLastY = 0
         ' Drawing order is painting order: shaded surfaces first, then the overlay layer, then the
         ' circles, so the circles stay on top.
-        CarteChoroRapport(Fond, AffichageCarte, NomCalqueSurfacique, NomVarRapport, nLignes_R_, Data_R_, Data_Iden_R_, Discretisation, Born, Nclasses, Denom_R, Denom_G, Denom_B, TracerContours, CouleurContours, Langue, Statistiques)
+        CarteChoroRapport(Fond, AffichageCarte, NomCalqueSurfacique, NomVarRapport, nLignes_R_, Data_R_, Data_Iden_R_, Discretisation, Born, Nclasses, Couleur_R, Couleur_G, Couleur_B, TracerContours, CouleurContours, Langue, Statistiques)
 
         DessinerHabillage(Fond, AffichageCarte, NomCalqueHabillage, CouleurHabillage, TracerContours)
 
@@ -164,9 +164,9 @@ Public Class Obj_CarteCombin2
 
         InitialiserDiscrétisation(Discretisation, Nclasses, nLignes_R_, Data_R_, Born, NclassesUtil, BornesUtil)
 
-        Dim Denom_B(0), Denom_G(0), Denom_R(0) As Integer
+        Dim Couleur_B(0), Couleur_G(0), Couleur_R(0) As Integer
 
-        InitialiserGammeCouleurs(Couleurs, Nclasses, Born, ValeurDivergence, Denom_R, Denom_G, Denom_B, InversionGammeCouleurs)
+        InitialiserGammeCouleurs(Couleurs, Nclasses, Born, ValeurDivergence, Couleur_R, Couleur_G, Couleur_B, InversionGammeCouleurs)
 
 
         Dim Statistiques(Nclasses, 3) As Double
@@ -189,7 +189,7 @@ Public Class Obj_CarteCombin2
         CalculerRayonCercles(nLignes_Q_, Data_Q_, Data_Iden_Q_, Data_Nom_Q_, PixelsMaximum, VmaxCercle, RayonsCercles, IdenCercles, NomCercles, ValCercles, YAPositifNegatif)
 
 
-        CarteCerclesCombin2(Fond, AffichageCarte, NomCalquePoints, NomVarCercle, nLignes_Q_, IdenCercles, RayonsCercles, ValCercles, NomCercles, CouleurCirconf, PixelsMaximum, VmaxCercle, YAPositifNegatif, LegendeLastY, NomVarRapport, Discretisation, nLignes_R_, Data_Iden_R_, Data_R_, Nclasses, Born, Denom_R, Denom_G, Denom_B, Langue, Statistiques)
+        CarteCerclesCombin2(Fond, AffichageCarte, NomCalquePoints, NomVarCercle, nLignes_Q_, IdenCercles, RayonsCercles, ValCercles, NomCercles, CouleurCirconf, PixelsMaximum, VmaxCercle, YAPositifNegatif, LegendeLastY, NomVarRapport, Discretisation, nLignes_R_, Data_Iden_R_, Data_R_, Nclasses, Born, Couleur_R, Couleur_G, Couleur_B, Langue, Statistiques)
 
         FaitAvecCoucouCarto(AffichageCarte)
         AffichageCarte.Dispose()
@@ -285,7 +285,7 @@ Public Class Obj_CarteCombin2
     'pour retrouver la  couleur de Périmère.
     Private Sub RechercherCouleurCercleRapport(ByVal IdenFond As String, nLignes_R_ As Long, Data_Iden_R_() As String, Data_R_() As Double, ByVal Nclasses As Integer, ByVal Born() As Double, ByVal couleur_R() As Integer, ByVal couleur_G() As Integer, ByVal couleur_B() As Integer, ByRef Brosse As SolidBrush)
         '====================================================================================================
-        Dim i_, k_ As Integer
+        Dim i_ As Integer
         Dim IdenEnCours As String, ValRencont As Double
         ' i_ stays 0 when the identifier has no row or its value lies above the top bound, and
         ' that case gives a white brush.

@@ -45,7 +45,7 @@ Public Class Obj_CarteCombin4
         End If
 
         'Creation d'un metafichier
-        Dim MeMetaFichier As Imaging.Metafile = New Imaging.Metafile((MetaFichierCarte), _
+        Dim MeMetaFichier As Imaging.Metafile = New Imaging.Metafile(MetaFichierCarte, _
         EcranControl, New Rectangle(0, 0, f.Width, f.Height), _
         System.Drawing.Imaging.MetafileFrameUnit.Pixel, System.Drawing.Imaging.EmfType.EmfPlusDual)
 
@@ -66,15 +66,15 @@ Public Class Obj_CarteCombin4
 
         Dim RayonsMinMaxI(nLignes_Q_) As Integer
         Dim IdenCercles(nLignes_Q_) As String
-        Dim NomCercles1(nLignes_Q_) As String
+        Dim NomCercles(nLignes_Q_) As String
         Dim ValMinMaxCercles(nLignes_Q_) As Double
         Dim YaPositifNegatif As Boolean = False
 
         CalculerRayonCercles(nLignes_Q_, Data_Q_, Data_Iden_Q_, Data_Nom_Q_, PixelsMaximum, VmaxCercle, _
-                              RayonsMinMaxI, IdenCercles, NomCercles1, ValMinMaxCercles, YaPositifNegatif)
+                              RayonsMinMaxI, IdenCercles, NomCercles, ValMinMaxCercles, YaPositifNegatif)
 
         CarteCerclesCombin4(Fond, GrapheEcran, NomCalquePoints, NomVarCercle, nLignes_Q_, _
-                            IdenCercles, RayonsMinMaxI, ValMinMaxCercles, NomCercles1, CouleurCirconf, _
+                            IdenCercles, RayonsMinMaxI, ValMinMaxCercles, NomCercles, CouleurCirconf, _
                             PixelsMaximum, VmaxCercle, YaPositifNegatif, _
                             NomVarNominal, nLignes_N_, Data_N_, Data_Iden_N_, _
                             CouleurContours, nModalites, Modalites, ModalitesEffectifs, ModalitesCouleurs, Langue)
@@ -137,9 +137,9 @@ Public Class Obj_CarteCombin4
 
         ' Layers and elements are typed Object, so TypeCalque, NomCalque, coordEcran and iden are
         ' resolved at run time.
-        For Each Fondd As Object In Fond.Calques
-            If Fondd.TypeCalque = "ponctuel" And _
-                Fondd.NomCalque = NomCalquePoints Then
+        For Each CalqueEnCours As Object In Fond.Calques
+            If CalqueEnCours.TypeCalque = "ponctuel" And _
+                CalqueEnCours.NomCalque = NomCalquePoints Then
 
                 ' Rows are painted from last to first, so row 1 is drawn last and stays on top of
                 ' any circle it overlaps.
@@ -147,12 +147,12 @@ Public Class Obj_CarteCombin4
                     ' Each row scans every element of the layer. Exit For stops at the first
                     ' matching identifier, so a duplicate point is never drawn. A row with no
                     ' matching point draws nothing.
-                    For Each e As Object In Fondd.ElementsCalques
+                    For Each e As Object In CalqueEnCours.ElementsCalques
                         TracerCercleOrig = e.coordEcran(0)
 
-                        Dim Choibla As String = e.iden
+                        Dim IdenEnCours As String = e.iden
 
-                        If IdenCercles(i_) = Choibla Then
+                        If IdenCercles(i_) = IdenEnCours Then
 
                             ' The bounding box is centred on the point. For example, R = 10 at
                             ' (100, 50) gives a box at (90, 40) that is 20 × 20.
@@ -162,7 +162,7 @@ Public Class Obj_CarteCombin4
 
                             ' This overwrites the brush colour for every circle, so the colour set
                             ' before the loop is never used for a circle.
-                            RechercherCouleurCercleModal(Choibla, nLignes_N_, Data_Iden_N_, Data_N_, _
+                            RechercherCouleurCercleModal(IdenEnCours, nLignes_N_, Data_Iden_N_, Data_N_, _
                                                          nModalites, Modalites, ModalitesCouleurs, pinceau)
                             ' An all-white fill is flagged so the category legend can account for
                             ' it.

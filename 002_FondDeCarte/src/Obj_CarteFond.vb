@@ -36,7 +36,7 @@ Public Class Obj_CarteFond
         End If
 
         'Creation d'un metafichier
-        Dim MeMetaFichier As Imaging.Metafile = New Imaging.Metafile((MetaFichierCarte), _
+        Dim MeMetaFichier As Imaging.Metafile = New Imaging.Metafile(MetaFichierCarte, _
         EcranControl, New Rectangle(0, 0, f.Width, f.Height), _
         System.Drawing.Imaging.MetafileFrameUnit.Pixel, System.Drawing.Imaging.EmfType.EmfPlusDual)
         GrapheEcran = Graphics.FromImage(MeMetaFichier)
@@ -47,14 +47,14 @@ Public Class Obj_CarteFond
 
         ' This is passed as a Long line width. 0.6 therefore becomes a 1-pixel pen, and 1.5
         ' becomes a 2-pixel pen (half rounds to even).
-        Dim DiamCercle As Double = 0.6
+        Dim EpaisseurTraitHabillage As Double = 0.6
         If YaCalqueSurfacique Then
             DessinFondSurfacique(Fond, GrapheEcran, NomCalqueSurfacique, CouleurSurfacique, CouleurArrierePlan)
-            DiamCercle = 1.5
+            EpaisseurTraitHabillage = 1.5
             If YaCalqueHabillage Then
                 ' -1 turns off the fill so the surfaces already drawn stay visible under the
                 ' outlines.
-                DessinFondHabillage(Fond, GrapheEcran, NomCalqueHabillage, CouleurHabillage, DiamCercle, -1)
+                DessinFondHabillage(Fond, GrapheEcran, NomCalqueHabillage, CouleurHabillage, EpaisseurTraitHabillage, -1)
             End If
             If YaCalquePonctuel Then
                 DessinFondPonctuel(Fond, GrapheEcran, NomCalquePonctuel, CouleurPonctuel, _
@@ -68,7 +68,7 @@ Public Class Obj_CarteFond
                 If YaCalqueHabillage Then
                     ' With no surface layer, the outline polygons are filled with the background
                     ' colour and serve as the base.
-                    DessinFondHabillage(Fond, GrapheEcran, NomCalqueHabillage, CouleurHabillage, DiamCercle, CouleurArrierePlan)
+                    DessinFondHabillage(Fond, GrapheEcran, NomCalqueHabillage, CouleurHabillage, EpaisseurTraitHabillage, CouleurArrierePlan)
                 End If
 
                 DessinFondPonctuel(Fond, GrapheEcran, NomCalquePonctuel, CouleurPonctuel, _
@@ -134,7 +134,7 @@ Public Class Obj_CarteFond
     End Sub
 #End Region
 
-#Region "Sub DessinHabillage"
+#Region "Sub DessinFondHabillage"
     Public Sub DessinFondHabillage(ByVal Fond As Obj_FondCarte, ByVal AffichageCarte As Graphics, _
                                         ByVal NomCalqueHabillage As String, ByVal CouleurHabillage As Long, _
                                         ByVal EpaisseurTraitHabillage As Long, ByVal CouleurArrierePlan As Long)
@@ -246,7 +246,7 @@ Public Class Obj_CarteFond
                                         Decaly = TracerPoint.Y - 3
                                     Else
                                         Decalx = TracerPoint.X + 2
-                                        Decaly = TracerPoint.Y - 0
+                                        Decaly = TracerPoint.Y
                                     End If
                                     AffichageCarte.DrawString(TracerFondNoms(Compteur), police, pinceau3, Decalx, Decaly)
                                     Exit For

@@ -36,7 +36,6 @@ Public Class Obj_FondCarte
     '--------------------------------------------------------------------------------------------------
     Public Sub LireFichierFondDeCarte(ByVal Langue As String, ByVal FichierFond As String)
         'déclaration des variables 
-        Dim nCoelments As Integer       'index du nombre d'éléments enregistrés dans le tableau
         Dim CoordAI() As Drawing.PointF       'tableau contenant les coordonnés brutes, donc non converties en coordonnés ecran
         Dim DebutLigne As Integer
         Dim TexteFichier As String      'contenu du fichier
@@ -50,7 +49,7 @@ Public Class Obj_FondCarte
         Dim SizeFileTotal As Long       'taille du contenu du fichier 
         Dim SizeFileStream As Integer
         Dim CaractereSeparateur As String
-        Dim ColorFileStream As System.IO.StreamReader       'reader utilisé pour lire le fichier fond de carte
+        Dim LecteurFichierAI As System.IO.StreamReader       'reader utilisé pour lire le fichier fond de carte
         Dim MyFileStream As System.IO.Stream            's'ouvre par la même occasion (cf plus bas)
         Dim LigneMere As String
         Dim YaCalque As Boolean
@@ -60,7 +59,6 @@ Public Class Obj_FondCarte
         iCalque = 0
         YaCalque = False
 
-        nCoelments = 0
         IdenEnCours = ""
         YaIdentifiant = False
 
@@ -72,9 +70,9 @@ Public Class Obj_FondCarte
 
         'ouvrir le fichier AI        
         MyFileStream = System.IO.File.OpenRead(FichierFond)
-        ColorFileStream = New System.IO.StreamReader(MyFileStream, System.Text.Encoding.Default)
-        TexteFichier = ColorFileStream.ReadToEnd()
-        ColorFileStream.Close()
+        LecteurFichierAI = New System.IO.StreamReader(MyFileStream, System.Text.Encoding.Default)
+        TexteFichier = LecteurFichierAI.ReadToEnd()
+        LecteurFichierAI.Close()
 
         ' CRLF is replaced before lone CR and LF so that one Windows line break becomes one
         ' separator, not two. After the last steps every line, the last one too, ends in CRLF,
@@ -132,13 +130,13 @@ Public Class Obj_FondCarte
             If YaCalque = True Then
                 ' Reading a path consumes all of its lines, including the line that ends it, so
                 ' the main loop never sees that ending line.
-                LireCoodonnees(TexteFichier, LigneMere, DebutLigne, CoordAI, YaDessin, ModeLectureIdentifiant, IdenEnCours, YaIdentifiant, Langue)
+                LireCoordonnees(TexteFichier, LigneMere, DebutLigne, CoordAI, YaDessin, ModeLectureIdentifiant, IdenEnCours, YaIdentifiant, Langue)
                 If ErreurFatale = True Then Exit Sub
             End If
 
             'lecture de l'identifiant positionnée sous le premier objet
             If YaCalque = True Then
-                ' Modes 1 to 3 read the identifier after its drawing, which LireCoodonnees cleared
+                ' Modes 1 to 3 read the identifier after its drawing, which LireCoordonnees cleared
                 ' when the drawing started. Mode 4 reads a note before the drawing and drops any
                 ' coordinates gathered so far.
                 Select Case ModeLectureIdentifiant
@@ -396,7 +394,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'lecture des identifiants enregistrés au mode 1
     '--------------------------------------------------------------------------------------------------
-    Private Sub LireIdentifiantMode1(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSgementEnCours As Long, ByRef YaIdentifiant As Boolean)
+    Private Sub LireIdentifiantMode1(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSegmentEnCours As Long, ByRef YaIdentifiant As Boolean)
         Dim DebutLigne As Integer
         Dim FinLigne As Integer
         Dim KPoint As Integer
@@ -415,11 +413,11 @@ FinDetection:
             ' segment 2. "&" is removed only when a dash is present.
             KPoint = InStr(1, IdenEnCours, "-", vbBinaryCompare)
             If KPoint > 0 Then
-                NumSgementEnCours = Val(Mid(IdenEnCours, KPoint + 1))
+                NumSegmentEnCours = Val(Mid(IdenEnCours, KPoint + 1))
                 IdenEnCours = Mid(IdenEnCours, 1, KPoint - 1)
                 IdenEnCours = Replace(IdenEnCours, "&", "", 1, -1, vbBinaryCompare)
             Else
-                NumSgementEnCours = 1
+                NumSegmentEnCours = 1
             End If
 
             ' An empty identifier leaves YaIdentifiant unchanged.
@@ -432,7 +430,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'lecture des identifiants enregistrés au mode 2
     '--------------------------------------------------------------------------------------------------
-    Private Sub LireIdentifiantMode2(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSgementEnCours As Long, ByRef YaIdentifiant As Boolean)
+    Private Sub LireIdentifiantMode2(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSegmentEnCours As Long, ByRef YaIdentifiant As Boolean)
         Dim PosDebutLabelCourant As Long
         Dim DebutLigneLabel As Long
         Dim FinLigneLabel As Long
@@ -451,10 +449,10 @@ FinDetection:
 
         KPoint = InStr(1, IdenEnCours, "-", vbBinaryCompare)
         If KPoint > 0 Then
-            NumSgementEnCours = Val(Mid(IdenEnCours, KPoint + 1))
+            NumSegmentEnCours = Val(Mid(IdenEnCours, KPoint + 1))
             IdenEnCours = Mid(IdenEnCours, 1, KPoint - 1)
         Else
-            NumSgementEnCours = 1
+            NumSegmentEnCours = 1
         End If
 
         If Len(IdenEnCours) > 0 Then YaIdentifiant = True
@@ -464,7 +462,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'lecture des identifiants enregistrés au mode 3
     '--------------------------------------------------------------------------------------------------
-    Private Sub LireIdentifiantMode3(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSgementEnCours As Long, ByRef YaIdentifiant As Boolean)
+    Private Sub LireIdentifiantMode3(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSegmentEnCours As Long, ByRef YaIdentifiant As Boolean)
         Dim PosDebutLabelCourant As Long
         Dim DebutLigneLabel As Long
         Dim FinLigneLabel As Long
@@ -482,10 +480,10 @@ FinDetection:
 
         KPoint = InStr(1, IdenEnCours, "-", vbBinaryCompare)
         If KPoint > 0 Then
-            NumSgementEnCours = Val(Mid(IdenEnCours, KPoint + 1))
+            NumSegmentEnCours = Val(Mid(IdenEnCours, KPoint + 1))
             IdenEnCours = Mid(IdenEnCours, 1, KPoint - 1)
         Else
-            NumSgementEnCours = 1
+            NumSegmentEnCours = 1
         End If
 
         If Len(IdenEnCours) > 0 Then YaIdentifiant = True
@@ -496,7 +494,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'lecture des identifiants enregistrés au mode 4
     '--------------------------------------------------------------------------------------------------
-    Private Sub LireIdentifiantMode4(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSgementEnCours As Long, ByRef YaIdentifiant As Boolean, ByRef CoordAI() As Drawing.PointF, ByRef YaCoord As Boolean)
+    Private Sub LireIdentifiantMode4(ByVal TxtFond As String, ByRef IdenEnCours As String, ByRef NumSegmentEnCours As Long, ByRef YaIdentifiant As Boolean, ByRef CoordAI() As Drawing.PointF, ByRef YaCoord As Boolean)
         Dim PosDebutLabelCourant As Long
         Dim DebutLigneLabel As Long
         Dim KPoint As Long
@@ -514,10 +512,10 @@ FinDetection:
 
         KPoint = InStr(1, IdenEnCours, "-", vbBinaryCompare)
         If KPoint > 0 Then
-            NumSgementEnCours = Val(Mid(IdenEnCours, KPoint + 1))
+            NumSegmentEnCours = Val(Mid(IdenEnCours, KPoint + 1))
             IdenEnCours = Mid(IdenEnCours, 1, KPoint - 1)
         Else
-            NumSgementEnCours = 1
+            NumSegmentEnCours = 1
         End If
 
         If Len(IdenEnCours) > 0 Then YaIdentifiant = True
@@ -528,7 +526,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'lire les coordonnées du polygone
     '--------------------------------------------------------------------------------------------------
-    Private Sub LireCoodonnees(ByVal FondCarteAI As String, ByVal TxtFond As String, ByRef DebutLigne As Integer, ByRef CoordAI() As Drawing.PointF, ByRef YaCoord As Boolean, ByVal ModeLectureIdentifiant As Integer, ByRef IdenEnCours As String, ByRef YaIdentifiant As Boolean, ByVal Langue As String)
+    Private Sub LireCoordonnees(ByVal FondCarteAI As String, ByVal TxtFond As String, ByRef DebutLigne As Integer, ByRef CoordAI() As Drawing.PointF, ByRef YaCoord As Boolean, ByVal ModeLectureIdentifiant As Integer, ByRef IdenEnCours As String, ByRef YaIdentifiant As Boolean, ByVal Langue As String)
         Dim PosEspaces() As Integer
         Dim FinLigne As Integer
         Dim RMin As Long
@@ -688,7 +686,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     'créer une nouvelle unité cartographique
     '--------------------------------------------------------------------------------------------------
-    Private Sub AjouterElementCartographique(ByRef nUnitesEnCours As Long, ByVal IdenEnCours As String, ByRef CoordAI() As Drawing.PointF, ByRef NumSgementEnCours As Long, ByRef YaIdentifiant As Boolean, ByRef YaCoord As Boolean, ByVal NumCalquesAI As Integer)
+    Private Sub AjouterElementCartographique(ByRef nUnitesEnCours As Long, ByVal IdenEnCours As String, ByRef CoordAI() As Drawing.PointF, ByRef NumSegmentEnCours As Long, ByRef YaIdentifiant As Boolean, ByRef YaCoord As Boolean, ByVal NumCalquesAI As Integer)
         Dim nCoordAI As Long
         Dim XX, YY As Double
         Dim ElementCartoTemp As Obj_ElementCartographique
@@ -705,7 +703,7 @@ FinDetection:
         ' The element keeps a reference to this array. The ReDim below allocates a new one for the
         ' next drawing, so the stored coordinates are not overwritten.
         ElementCartoTemp.CoordAI = CoordAI
-        ElementCartoTemp.segment = NumSgementEnCours
+        ElementCartoTemp.segment = NumSegmentEnCours
         ' NumCalquesAI is the number of layers added, which in the 1-based Collection is the last
         ' one.
         Calques(NumCalquesAI).ElementsCalques.add(ElementCartoTemp)
@@ -730,7 +728,7 @@ FinDetection:
         'reinitialiser l'identifiant pour le dessin suivant
         IdenEnCours = ""
         ' Nothing sets a Long to 0.
-        NumSgementEnCours = Nothing
+        NumSegmentEnCours = Nothing
         YaIdentifiant = False
         YaCoord = False
     End Sub
@@ -780,8 +778,8 @@ FinDetection:
         Dim mYmaxCal As Double
         Dim CoordEcran() As System.Drawing.Point
         Dim CoordBis() As System.Drawing.PointF
-        Dim NumCal As Object
-        Dim NumElemCal As Object
+        Dim CalqueEnCours As Object
+        Dim ElementEnCours As Object
         Dim j As Long
         Dim Z As Long
         ' The target area is fixed at 665 by 740; PictBoxWidth and PictBoxHeigth are not used
@@ -807,11 +805,7 @@ FinDetection:
         End If
 
         'définir les offset XminAI and YminAI à sommer pour mettre le minimum du fond de carte à zéro
-        If XminFondDeCarteAI > 0 Then
-            XminAI = XminFondDeCarteAI * -1
-        Else
-            XminAI = XminFondDeCarteAI * -1
-        End If
+        XminAI = XminFondDeCarteAI * -1
 
         If YminFondDeCarteAI > 0 Then
             YminAI = YminFondDeCarteAI * -1
@@ -825,9 +819,9 @@ FinDetection:
         mYmaxFondDeCarte = -1.0E+99
 
         'projeter le fond de carte ( 3) système d'angulaire à orthonormé (4) réduit
-        For Each NumCal In Calques
-            For Each NumElemCal In NumCal.ElementsCalques
-                With NumElemCal
+        For Each CalqueEnCours In Calques
+            For Each ElementEnCours In CalqueEnCours.ElementsCalques
+                With ElementEnCours
                     'sauver les coordonnées ecran pour pouvoir créer les polylignes sur le canvas
                     Z = UBound(.CoordAI)
                     ReDim CoordBis(Z)
@@ -858,9 +852,9 @@ FinDetection:
         mYmaxFondDeCarte = -1.0E+99
 
         'inverser la coordonnée en Y
-        For Each NumCal In Calques
-            For Each NumElemCal In NumCal.ElementsCalques
-                With NumElemCal
+        For Each CalqueEnCours In Calques
+            For Each ElementEnCours In CalqueEnCours.ElementsCalques
+                With ElementEnCours
                     ' CoordAIBis has the same bound as CoordAI.
                     Z = UBound(.CoordAI)
                     ReDim CoordBis(Z)
@@ -886,7 +880,7 @@ FinDetection:
         YmaxFondDeCarte = -1.0E+99
 
         'ramener les coordonnées brutes tirées du fichier.AI à 0 0 pour la picturebox1
-        For Each NumCal In Calques
+        For Each CalqueEnCours In Calques
 
             'définir l'emprise minimum du calque à l'écran
             mXminCal = 1.0E+99
@@ -895,14 +889,14 @@ FinDetection:
             mYmaxCal = -1.0E+99
 
 
-            For Each NumElemCal In NumCal.ElementsCalques
+            For Each ElementEnCours In CalqueEnCours.ElementsCalques
                 'définir l'emprise minimum de l'unité cartographique à l'écran
                 mXminElement = 1.0E+99
                 mYminElement = 1.0E+99
                 mXmaxElement = -1.0E+99
                 mYmaxElement = -1.0E+99
 
-                With NumElemCal
+                With ElementEnCours
                     'créer un point
                     Z = UBound(.CoordAI)
                     ReDim CoordEcran(Z)
@@ -940,10 +934,10 @@ FinDetection:
                 ' Layer extents are rewritten after each element, so the last write covers the
                 ' whole layer. A layer with no elements gets no extents, and its sentinels leave
                 ' the map extents unchanged.
-                NumCal.XminCalque = mXminCal
-                NumCal.YminCalque = mYminCal
-                NumCal.XmaxCalque = mXmaxCal
-                NumCal.YmaxCalque = mYmaxCal
+                CalqueEnCours.XminCalque = mXminCal
+                CalqueEnCours.YminCalque = mYminCal
+                CalqueEnCours.XmaxCalque = mXmaxCal
+                CalqueEnCours.YmaxCalque = mYmaxCal
 
 
             Next
@@ -962,7 +956,7 @@ FinDetection:
     '--------------------------------------------------------------------------------------------------
     Public Sub OuvrirFichierAI(ByRef FichierFond As String, ByVal Langue As String, ByRef PathFondDeCarte As String, ByRef ErreurOuvertureFichier As Boolean)
         'déclaration des variables
-        Dim FileNameWithExt, FileNameNoExt, FileExtention, TypeLangue, FileDialog, FileDialogTitle, MsgBoxTitle As String
+        Dim FileNameWithExt, FileNameNoExt, FileExtention, TypeLangue, FileDialogFilter, FileDialogTitle, MsgBoxTitle As String
         Dim openFileDialog1 As OpenFileDialog
 
         Dim FileCheckExist As Boolean
@@ -981,39 +975,39 @@ FinDetection:
         PathFondDeCarte = ""
 
         'définir l'entête de l'explorateur de fichier Windows
-        FileDialog = ""
+        FileDialogFilter = ""
         FileDialogTitle = ""
         MsgBoxTitle = ""
         Select Case Langue
             Case "FR"
-                FileDialog = My.Resources.R001_A
+                FileDialogFilter = My.Resources.R001_A
                 FileDialogTitle = My.Resources.R002_A
                 MsgBoxTitle = My.Resources.R003_A & vbCrLf & My.Resources.R004_A
             Case "GB"
-                FileDialog = My.Resources.R001_B
+                FileDialogFilter = My.Resources.R001_B
                 FileDialogTitle = My.Resources.R002_B
                 MsgBoxTitle = My.Resources.R003_B & vbCrLf & My.Resources.R004_B
             Case "SP"
-                FileDialog = My.Resources.R001_C
+                FileDialogFilter = My.Resources.R001_C
                 FileDialogTitle = My.Resources.R002_C
                 MsgBoxTitle = My.Resources.R003_C & vbCrLf & My.Resources.R004_C
             Case "PT"
-                FileDialog = My.Resources.R001_D
+                FileDialogFilter = My.Resources.R001_D
                 FileDialogTitle = My.Resources.R002_D
                 MsgBoxTitle = My.Resources.R003_D & vbCrLf & My.Resources.R004_D
             Case "DE"
-                FileDialog = My.Resources.R001_E
+                FileDialogFilter = My.Resources.R001_E
                 FileDialogTitle = My.Resources.R002_E
                 MsgBoxTitle = My.Resources.R003_E & vbCrLf & My.Resources.R004_E
         End Select
 
         ' The filter has the form "description|pattern"; the resource supplies the description.
-        FileDialog = FileDialog & "|*.ai"
+        FileDialogFilter = FileDialogFilter & "|*.ai"
 
         'si invalide alors ouvrir la fenêtre dialogue pour récupérer le chemin d'accès 
         openFileDialog1 = New OpenFileDialog
         openFileDialog1.FileName = ""
-        openFileDialog1.Filter = FileDialog
+        openFileDialog1.Filter = FileDialogFilter
         openFileDialog1.Title = FileDialogTitle
 
         If openFileDialog1.ShowDialog() = DialogResult.OK Then

@@ -117,7 +117,7 @@ Module SubPartagees
 
         'Premier cercle à échelle locale
         Dim xLegende As Double, yLegende As Double, PosXLegende As Integer, PosYLegende As Integer
-        Dim LegendeWidth As Integer = 665, TempsVariable As String
+        Dim LegendeWidth As Integer = 665, ValeurTexte As String
         Dim RectangleXRemplir As Integer = 650
         xLegende = 680 + 4
         yLegende = LegendeLastY + 40
@@ -153,11 +153,11 @@ Module SubPartagees
             ' error path.
             If (ValCercles_c(i) = 0) Then Continue For
 
-            TempsVariable = ""
+            ValeurTexte = ""
             Dim ValeurLegende As String = ""
             For n As Long = 1 To nLignes_Q_ 'pour avoir la bonne valeur et le bon nom pour la légende
                 If (ValCercles_c(i) = ValCercles(n)) Then
-                    TempsVariable = ValCercles(n)
+                    ValeurTexte = ValCercles(n)
                     ValeurLegende = NomCercles(n)
                     Exit For
                 End If
@@ -190,7 +190,7 @@ Module SubPartagees
             ' The sign is read back from the value text: zero or positive is red, negative is
             ' blue.
             If (YaPositifNegatif = True And TypeCombin = "TYPEA") Then
-                If (Val(TempsVariable) >= 0) Then
+                If (Val(ValeurTexte) >= 0) Then
                     Remplissage.Color = Color.Red
                     affichageCarte.FillEllipse(Remplissage, xCercle.X - rayon, xCercle.Y - rayon, diametre, diametre)
                 Else
@@ -203,7 +203,7 @@ Module SubPartagees
                 Remplissage.Color = Color.LightGray
                 affichageCarte.FillEllipse(Remplissage, xCercle.X - rayon, xCercle.Y - rayon, diametre, diametre)
                 Contours.Width = 1
-                If (Val(TempsVariable)) >= 0 Then
+                If (Val(ValeurTexte)) >= 0 Then
                     Contours.Color = Color.Red
                     affichageCarte.DrawEllipse(Contours, xCercle.X - rayon, xCercle.Y - rayon, diametre, diametre)
                 Else
@@ -216,9 +216,9 @@ Module SubPartagees
             PosXLegende = xLegende + 110
             ' The value is right-aligned at xLegende + 110 by measuring its width. The name is
             ' left-aligned at + 120.
-            Dim txt_TailleCorrecte As SizeF = affichageCarte.MeasureString(TempsVariable, PoliceModal)
+            Dim txt_TailleCorrecte As SizeF = affichageCarte.MeasureString(ValeurTexte, PoliceModal)
             PosXLegende = PosXLegende - txt_TailleCorrecte.Width
-            affichageCarte.DrawString(TempsVariable, PoliceModal, BrushLettre, PosXLegende, PosYLegende - 4)
+            affichageCarte.DrawString(ValeurTexte, PoliceModal, BrushLettre, PosXLegende, PosYLegende - 4)
             PosXLegende = xLegende + 120
             affichageCarte.DrawString(ValeurLegende, PoliceModal, BrushLettre, PosXLegende, PosYLegende - 4)
             yLegende = yLegende + rayon_c / 2
@@ -236,7 +236,7 @@ Module SubPartagees
         Dim i As Long, Ligne1 As Long, PivotCrit As Long, _
             j As Long, Colonne As Long, k As Long, Classe As Long, ColTemp As Long, _
             PivotTemp As Long
-        Dim Will As Integer
+        Dim Rang As Integer
         Dim Limite As Long
         Try
             ReDim InputCrit(NlignesStat, 5)
@@ -303,13 +303,13 @@ Module SubPartagees
             Next Limite
             Colonne = Nclasses
             ColTemp = NlignesStat + 1
-            For Will = 1 To Colonne
-                k = Nclasses - Will + 1
+            For Rang = 1 To Colonne
+                k = Nclasses - Rang + 1
                 PivotTemp = ColTemp - 1
                 If (PivotTemp <= 0) Then Exit Sub
                 ColTemp = Critère(PivotTemp, k)
                 Born(k - 1) = VecteurCopie(ColTemp - 1)
-            Next Will
+            Next Rang
             Born(Nclasses) = VecteurCopie(NlignesStat)
             Born(0) = VecteurCopie(1)
             Array.Reverse(Born, 0, Nclasses + 1)
@@ -336,13 +336,11 @@ Module SubPartagees
                 Born(3) = VecteurCopie(2)
                 Born(2) = VecteurCopie(1)
                 Born(1) = 0
-                Born(1) = 0
             Case 3
                 Born(5) = VecteurCopie(3)
                 Born(4) = VecteurCopie(2)
                 Born(3) = VecteurCopie(1)
                 Born(2) = 0
-                Born(1) = 0
                 Born(1) = 0
             Case 2
                 Born(5) = VecteurCopie(2)
@@ -350,13 +348,11 @@ Module SubPartagees
                 Born(3) = 0
                 Born(2) = 0
                 Born(1) = 0
-                Born(1) = 0
             Case 1
                 Born(5) = VecteurCopie(1)
                 Born(4) = 0
                 Born(3) = 0
                 Born(2) = 0
-                Born(1) = 0
                 Born(1) = 0
         End Select
     End Sub
@@ -824,7 +820,7 @@ Module SubPartagees
         Dim i As Long, Ligne1 As Long, PivotCrit As Long, _
             j As Long, Colonne As Long, k As Long, Classe As Long, ColTemp As Long, _
             PivotTemp As Long
-        Dim Will As Integer
+        Dim Rang As Integer
         Dim Limite As Long
         ReDim InputCrit(NlignesStat, 10)
         ReDim Critère(NlignesStat, 10)
@@ -890,14 +886,14 @@ Module SubPartagees
         ColTemp = NlignesStat + 1
         ' Backtracks from the last row. Critère gives the first row of class k, and the value in
         ' the row just before it becomes Born(k - 1).
-        For Will = 1 To Colonne
-            k = Nclasses - Will + 1
+        For Rang = 1 To Colonne
+            k = Nclasses - Rang + 1
             PivotTemp = ColTemp - 1
             If (PivotTemp <= 0) Then Exit Sub
             ColTemp = Critère(PivotTemp, k)
             ' For k = 1 this reads the unused row 0; Born(0) is overwritten below.
             Born(k - 1) = VecteurCopie(ColTemp - 1)
-        Next Will
+        Next Rang
         Born(Nclasses) = VecteurCopie(NlignesStat)
         Born(0) = VecteurCopie(1)
         ' Born was filled from largest to smallest, and reversing puts it in ascending order.
@@ -912,7 +908,6 @@ Module SubPartagees
     Public Sub DiscretQuantiles(ByVal VecteurCopie() As Double, ByVal NlignesStat As Long, ByRef Discretisation As String, ByRef Nclasses As Integer, ByRef Born() As Double)
         Dim NumeroLigne As Long
         Dim pas As Double
-        Dim DiscretisationPetitEffectif As String
 
         Dim Quantiles(10) As Double
 
@@ -920,8 +915,7 @@ Module SubPartagees
 
         ' Fewer than 6 values give one class per value, in equal-count classes.
         If (NlignesStat < 6) Then
-            DiscretisationPetitEffectif = "=Ef"
-            Discretisation = DiscretisationPetitEffectif
+            Discretisation = "=Ef"
             Nclasses = NlignesStat
         End If
         Select Case (Discretisation)
@@ -1142,10 +1136,8 @@ Module SubPartagees
     ''' EffectifsDiagramme is only added to here, so it must arrive zeroed.
     ''' </summary>
     Private Sub HistogrammeCompterEffectifs(ByRef EffectifsHistogramme() As Long, ByVal nLignes_R_ As Long, ByVal Data_R_() As Double, ByVal Nclasses As Integer, ByVal Born() As Double, ByRef EffectifsDiagramme() As Long, ByRef EffectifsCumules() As Long)
-        Dim nDiagrammeClasses As Long
         Dim borneInf As Double, borneSup As Double, EffectifTotal As Long, pas As Double, _
             diff As Double, BORNE_MINI As Double
-        Dim valeur(nDiagrammeClasses) As Double, valeur_h(nDiagrammeClasses) As Double
 
         EffectifTotal = 0
 
@@ -1224,7 +1216,7 @@ ValeurSuivante:
         Dim CrayonRouge As New Pen(Color.Red)
         Dim CrayonBleu As New Pen(Color.Blue), yc1 As Long, yc2 As Long, hcapres As Long
 
-        Dim ValeursHisto() As Double, ValPourcentage As Double, TempsVal As Double
+        Dim ValeursHisto() As Double, ValPourcentage As Double, LargeurClasse As Double
         ReDim ValeursHisto(Nclasses)
 
         LegendeLastY = LegendeLastY + 10
@@ -1232,11 +1224,11 @@ ValeurSuivante:
         'calcul des valeurs pour l'histogramme à barres avec les effectifs
         Dim VmaxValeursHisto As Double = -1.0E+99
         For i As Long = 1 To Nclasses
-            TempsVal = Math.Abs(Born(i) - Born(i - 1))
-            If (TempsVal > 0) Then
+            LargeurClasse = Math.Abs(Born(i) - Born(i - 1))
+            If (LargeurClasse > 0) Then
                 ' Bar height is count per unit of class width, so classes of different widths
                 ' compare fairly. For example, 20 values in a class 5 wide give a density of 4.
-                ValeursHisto(i) = EffectifsHistogramme(i) / TempsVal
+                ValeursHisto(i) = EffectifsHistogramme(i) / LargeurClasse
                 If (VmaxValeursHisto < ValeursHisto(i)) Then VmaxValeursHisto = ValeursHisto(i)
             Else
                 ValeursHisto(i) = 0
@@ -1254,7 +1246,6 @@ ValeurSuivante:
             ' spans x 32 to 64.
             xh = 129 / diff * (Born(i - 1) - Born(0))
             ht = 129 / diff * (Born(i) - Born(0))
-            xh = xh
             ht = ht - xh
             xh = xh + DebutX
             If (EffectifsHistogramme(i) > 0) Then
@@ -1279,7 +1270,6 @@ ValeurSuivante:
 
         'calcul des valeurs pour l'histogramme en courbe
         Dim VmaxDiagramme As Double = -1.0E+99
-        Dim valeur As Long, valeur_h As Long
         For i As Long = 1 To 130
             If (VmaxDiagramme < EffectifsDiagramme(i)) Then VmaxDiagramme = EffectifsDiagramme(i)
         Next i
@@ -1288,7 +1278,6 @@ ValeurSuivante:
             ValPourcentage = 40 / VmaxDiagramme * EffectifsDiagramme(i)
             ' Non-empty bins get at least 1 pixel.
             If (EffectifsDiagramme(i) > 0 And ValPourcentage < 1) Then ValPourcentage = 1
-            valeur_h = valeur + ValPourcentage
             affichageCarte.DrawLine(CrayonRouge, CInt(DebutX) + (i - 1), LegendeLastY + 80 + 2, CInt(DebutX) + (i - 1), LegendeLastY + 80 + 2 + CInt(ValPourcentage))
         Next i
         affichageCarte.DrawLine(Contours, CInt(DebutX), LegendeLastY + 80 + 2, CInt(DebutX) + 129, LegendeLastY + 80 + 2)
